@@ -189,8 +189,8 @@ Public Class FPromedios
 
     ''' <summary>
     ''' Builds the table behind the grid. The first five columns reject nulls, so adding a source
-    ''' row with a missing key or name throws. Lookups by differently cased names still match, since
-    ''' DataTable ignores case when the name is unambiguous.
+    ''' row with a missing key or name throws. The names are written as Prepara_Columnas_DataGridView
+    ''' looks them up, since the grid's lookup by column name may be case-sensitive.
     ''' </summary>
     Private Function Crea_Columnas_DataTablexCodigo() As DataTable
         Dim DT As DataTable = New DataTable("Datos")
@@ -210,19 +210,19 @@ Public Class FPromedios
         col.ReadOnly = False
         DT.Columns.Add(col)
         'Nombre
-        col = New DataColumn("Nombre")
+        col = New DataColumn("nombre")
         col.DataType = System.Type.GetType("System.String")
         col.AllowDBNull = False
         col.ReadOnly = False
         DT.Columns.Add(col)
         'Apellido Paterno
-        col = New DataColumn("Apellido_Paterno")
+        col = New DataColumn("apellido_paterno")
         col.DataType = System.Type.GetType("System.String")
         col.AllowDBNull = False
         col.ReadOnly = False
         DT.Columns.Add(col)
         'Apellido Materno
-        col = New DataColumn("Apellido_Materno")
+        col = New DataColumn("apellido_materno")
         col.DataType = System.Type.GetType("System.String")
         col.AllowDBNull = False
         col.ReadOnly = False
@@ -241,7 +241,8 @@ Public Class FPromedios
         DT.Columns.Add(col)
         'promedio
         col = New DataColumn("promedio")
-        col.DataType = System.Type.GetType("System.String")
+        ' Numeric, so that the view's "promedio desc" puts 10.00 before 9.50.
+        col.DataType = System.Type.GetType("System.Decimal")
         col.AllowDBNull = True
         col.ReadOnly = False
         DT.Columns.Add(col)
@@ -424,7 +425,7 @@ Public Class FPromedios
                     cmd.CommandTimeout = 60
 
                     'el código del grado
-                    cmd.Parameters.Add("@claveGrado", SqlDbType.VarChar, 1).Value = grado
+                    cmd.Parameters.Add("@claveGrado", SqlDbType.VarChar, 2).Value = grado
 
                     'el código del ciclo escolar
                     cmd.Parameters.Add("@ciclo", SqlDbType.VarChar, 9).Value = ciclo
