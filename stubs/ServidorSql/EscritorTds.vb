@@ -41,7 +41,8 @@ Public Class EscritorTds
         Write(CByte(&H81))
         Write(CUShort(columnas))
         For i = 0 To columnas - 1
-            Dim valores = resultado.Filas.Select(Function(f) f(i)).Where(Function(v) Not TypeOf v Is DBNull).ToList()
+            Dim columna = i
+            Dim valores = resultado.Filas.Select(Function(f) f(columna)).Where(Function(v) Not TypeOf v Is DBNull).ToList()
             Dim enteros = valores.All(Function(v) TypeOf v Is Byte OrElse TypeOf v Is Short OrElse TypeOf v Is Integer OrElse TypeOf v Is Long OrElse TypeOf v Is Boolean)
             Dim numeros = valores.All(Function(v) TypeOf v Is Decimal OrElse TypeOf v Is Double OrElse TypeOf v Is Single OrElse
                                                TypeOf v Is Byte OrElse TypeOf v Is Short OrElse TypeOf v Is Integer OrElse TypeOf v Is Long)
