@@ -43,9 +43,9 @@ Public Class EscritorTds
         For i = 0 To columnas - 1
             Dim columna = i
             Dim valores = resultado.Filas.Select(Function(f) f(columna)).Where(Function(v) Not TypeOf v Is DBNull).ToList()
-            Dim enteros = valores.All(Function(v) TypeOf v Is Byte OrElse TypeOf v Is Short OrElse TypeOf v Is Integer OrElse TypeOf v Is Long OrElse TypeOf v Is Boolean)
-            Dim numeros = valores.All(Function(v) TypeOf v Is Decimal OrElse TypeOf v Is Double OrElse TypeOf v Is Single OrElse
-                                               TypeOf v Is Byte OrElse TypeOf v Is Short OrElse TypeOf v Is Integer OrElse TypeOf v Is Long)
+            Dim enteros = valores.All(AddressOf EsEntero)
+            Dim numeros = valores.All(Function(v) (EsEntero(v) AndAlso Not TypeOf v Is Boolean) OrElse
+                                               TypeOf v Is Decimal OrElse TypeOf v Is Double OrElse TypeOf v Is Single)
             Write(0)
             Write(CUShort(1))
             If valores.Count > 0 AndAlso enteros Then
@@ -81,6 +81,10 @@ Public Class EscritorTds
             Next
         Next
     End Sub
+
+    Private Shared Function EsEntero(valor As Object) As Boolean
+        Return TypeOf valor Is Byte OrElse TypeOf valor Is Short OrElse TypeOf valor Is Integer OrElse TypeOf valor Is Long OrElse TypeOf valor Is Boolean
+    End Function
 
     Private Sub EscribirValor(valor As Object, tipo As TipoColumna, tamano As Byte)
         Dim nulo = TypeOf valor Is DBNull
