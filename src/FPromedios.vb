@@ -27,7 +27,7 @@ Public Class FPromedios
 
     Private Property _facultad As String
     ''' <summary>
-    ''' Set by whichever selection combo changed last; both modes read it.
+    ''' Set from the combo of the mode chosen, when it or its selection changes; both modes read it.
     ''' </summary>
     Private Property _cicloEscolar As Calcular_Ciclo_Periodo.CicloEscolar
     Private Property _ciclosEscolaresFacade As Calcular_Ciclo_Periodo.CiclosEscolaresFacade
@@ -615,6 +615,7 @@ Public Class FPromedios
         Catch ex As SqlException
             MessageBox.Show(ex.Message, "ERROR",
                             MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
+            sqlconection.Close()
             If Not data Is Nothing Then
                 data.Dispose()
                 data = Nothing
@@ -663,6 +664,8 @@ Public Class FPromedios
                 Me.GroupBox2.Refresh()
                 Me.Text = "Promedios de 1 Ciclo Escolar"
 
+                ' The generation combo may have set _cicloEscolar since; take the cycle shown again.
+                If Me.cb_ciclo_escolar.SelectedIndex <> -1 Then _cicloEscolar = _ciclosEscolaresFacade.GetCicloEscolarInicial(Me.cb_ciclo_escolar.SelectedValue.ToString, 6)
                 Me.cb_ciclo_escolar.Location = New Point(61, 50)
                 Me.cb_ciclo_escolar.Visible = True
                 Me.cb_ciclo_escolar.Refresh()
@@ -700,6 +703,8 @@ Public Class FPromedios
                 Me.GroupBox2.Refresh()
                 Me.Text = "Promedios de Todos los Semestres"
 
+                ' The cycle combo may have set _cicloEscolar since; take the generation shown again.
+                cb_generacion_SelectedIndexChanged(Me.cb_generacion, EventArgs.Empty)
                 Me.cb_generacion.Location = New Point(69, 50)
                 Me.cb_generacion.Visible = True
                 Me.cb_generacion.Refresh()
@@ -926,7 +931,9 @@ Public Class FPromedios
     End Sub
 
     Private Sub cb_generacion_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_generacion.SelectedIndexChanged
-        If Me.cb_generacion.SelectedIndex <> -1 AndAlso iniciaValidacion Then
+        ' The first entry, "XXXX", is no generation and has no cycle to build.
+        If Me.cb_generacion.SelectedIndex <> -1 AndAlso iniciaValidacion _
+            AndAlso Me.cb_generacion.SelectedValue <> "XXXX" Then
             ' Builds the generation's first cycle from its year, so 2019 gives "2019-2020". Under
             ' Option Strict Off, the + 1 converts the value to a number before adding.
             Dim cicloEscolarBuscado = String.Format("{0}-{1}", Me.cb_generacion.SelectedValue, Me.cb_generacion.SelectedValue + 1)

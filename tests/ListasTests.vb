@@ -26,6 +26,26 @@ Public Class ListasTests
             Assert.Equal({"1001 101 2019 2019-2020 9.20", "1002 101 2019 2019-2020 9.70", "1003 101 2019 2019-2020 9.50"},
                          v.Guardados())
             Assert.Equal(Ventana.ADVERTENCIA, v.Mensajes.Count)
+
+            ' Going back to the first entry, "XXXX", counts as no generation chosen.
+            v.Elegir("rb_Licenciatura", "rb_todos_semestres", "XXXX")
+            v.Pulsar("b_generar")
+            Assert.Equal("Es necesario escribir la Generación", v.Mensajes.Last())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CambiarDeModo_CadaListaSigueLoQueMuestraSuCombo()
+        ' Each mode lists what its own combo shows, whatever the other combo picked in between.
+        Using v As New Ventana
+            v.Elegir("rb_Licenciatura", "rb_1_semestre", "2021-2022")
+            v.Elegir("rb_Licenciatura", "rb_todos_semestres", "2019")
+            v.Generar("rb_Licenciatura", "rb_1_semestre", "2021-2022")
+            Assert.Equal({"1002 10.00", "1001 9.40", "1004 8.50", "1006 9.10"}, v.Filas())
+
+            v.Elegir("rb_Licenciatura", "rb_todos_semestres", "2019")
+            v.Pulsar("b_generar")
+            Assert.Equal({"1002 9.70", "1003 9.50", "1001 9.20"}, v.Filas())
         End Using
     End Sub
 
@@ -67,6 +87,10 @@ Public Class ListasTests
             Assert.Equal(Ventana.ADVERTENCIA + 1, v.Mensajes.Count)
             Assert.Contains("AlumnosPromedioTOP10", v.Mensajes.Last())
             Assert.Equal(4, v.Filas().Length)
+
+            ' The connection is closed after the error, so a second Generar runs the same way.
+            v.Pulsar("b_generar")
+            Assert.Equal({v.Mensajes(Ventana.ADVERTENCIA)}, v.Mensajes.Skip(Ventana.ADVERTENCIA + 1))
         End Using
     End Sub
 End Class
