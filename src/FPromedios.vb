@@ -2,13 +2,8 @@ Option Strict Off
 Imports System.Windows.Forms
 Imports System
 Imports System.Data
-Imports System.Data.OleDb
-Imports System.Data.Common
 Imports System.Data.SqlClient
 
-Imports System.Drawing.Rectangle
-Imports System.Object
-Imports System.String
 Imports System.Linq
 
 Public Class FPromedios
@@ -388,7 +383,7 @@ Public Class FPromedios
     ''' occurs.
     ''' </summary>
     Private Function RegresaDatos_BD(ByVal generacion As String, ByVal clave_grado As String) As DataTable
-        Dim sqlconexion As New SqlConnection(My.Settings.cadena.ToString)
+        Dim sqlconexion As New SqlConnection(My.Settings.cadena)
         Dim data As New DataTable
         Dim coman As New SqlDataAdapter("Regresa_DatosAlumnosxGeneracion_TOP10", sqlconexion)
         coman.SelectCommand.CommandType = CommandType.StoredProcedure
@@ -419,7 +414,7 @@ Public Class FPromedios
                                                         ByVal promedio As Double) As DataTable
         Dim dt As New DataTable
         Try
-            Using con As New SqlConnection(My.Settings.cadena.ToString)
+            Using con As New SqlConnection(My.Settings.cadena)
                 Using cmd As New SqlCommand("PromedioAlumnosxCicloEscolar", con)
                     cmd.CommandType = CommandType.StoredProcedure
                     cmd.CommandTimeout = 60
@@ -456,7 +451,7 @@ Public Class FPromedios
     ''' Configura_DataGridView applies it.
     ''' </summary>
     Private Function PromedioAlumnosxGeneracion_BD(ByVal generacion As String, ByVal grado As String) As DataTable
-        Dim sqlconexion As New SqlConnection(My.Settings.cadena.ToString)
+        Dim sqlconexion As New SqlConnection(My.Settings.cadena)
         Dim data As New DataTable
         Dim coman As New SqlDataAdapter("PromedioAlumnos", sqlconexion)
         coman.SelectCommand.CommandType = CommandType.StoredProcedure
@@ -485,10 +480,6 @@ Public Class FPromedios
         Dim dtPromedios As DataTable
         'Obtiene la estructura para el datatable
         dtPromedios = Me.Crea_Columnas_DataTablexCodigo
-        'iniciar iterador array
-        Dim i As Short = 0
-        Dim carrera As String = ""
-        Dim generacion2 As Short = 0
 
         ' Caches the expected level per career, plan, area and generation, so GetNivelGeneracion
         ' runs once per combination rather than once per student. It is rebuilt on each call
@@ -590,7 +581,6 @@ Public Class FPromedios
         Dim sqlparam_promedio As SqlParameter = New SqlParameter("@promedio", promedio)
         sqldata.SelectCommand.Parameters.Add(sqlparam_promedio)
 
-        Dim exito As Boolean = True
         Try
             ' This is the form-wide connection, so it must be closed on entry, because Open on an
             ' already open connection throws.
@@ -742,7 +732,6 @@ Public Class FPromedios
         Dim sqlparam_ciclo As SqlParameter = New SqlParameter("@ciclo", ciclo)
         sqldata.SelectCommand.Parameters.Add(sqlparam_ciclo)
 
-        Dim exito As Boolean = True
         Try
             ' The connection argument is the form-wide field, which must be closed when this runs.
             sqlconection.Open()
@@ -779,7 +768,6 @@ Public Class FPromedios
     End Function
 
     Private Sub Agregar_Datos_Combobox_Generacion(ByRef combo_box As System.Windows.Forms.ComboBox)
-        Dim dt As DataTable = Nothing
         Dim coman As BindingSource = Nothing
         coman = CType(combo_box.DataSource, BindingSource)
 
@@ -829,7 +817,6 @@ Public Class FPromedios
         Dim sqlparam_promedio As SqlParameter = New SqlParameter("@promedio", promedio)
         sqldata.SelectCommand.Parameters.Add(sqlparam_promedio)
 
-        Dim exito As Boolean = True
         Try
             sqlconection.Open()
             Dim res As Integer = sqldata.SelectCommand.ExecuteNonQuery()
