@@ -968,7 +968,7 @@ Public Class FPromedios
     End Sub
 
     Private Sub TextBox1_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextBox1.KeyPress
-        If e.KeyChar = Chr(13) Then 'Presionó ENTER
+        If e.KeyChar = ControlChars.Cr Then 'Presionó ENTER
             Dim comu As ComunesCalif.Comunes
             comu = New ComunesCalif.Comunes
             'Validar datos
@@ -1022,7 +1022,7 @@ Public Class FPromedios
             End If
 
         Catch ex As Exception
-            MessageBox.Show(ex, "ERROR", 0, 16)
+            MessageBox.Show(ex.ToString, "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
         Return texto_promedio
