@@ -84,22 +84,20 @@ Public Class FPromedios
     ''' Copies the twelve display fields by name and leaves out other source columns such as level
     ''' and plan. It returns the same table it received.
     ''' </summary>
-    Private Function Inserta_Renglones_DataTablexCodigo(ByVal obj_participantes As DataRow, ByVal DT_gridview As DataTable) As DataTable
-        Dim row As DataRow = Nothing
-
-        row = DT_gridview.NewRow
-        row("id_dependencia") = obj_participantes("id_dependencia")
-        row("clave_unica") = obj_participantes("clave_unica")
-        row("nombre") = obj_participantes("nombre")
-        row("apellido_paterno") = obj_participantes("apellido_paterno")
-        row("apellido_materno") = obj_participantes("apellido_materno")
-        row("clave_carrera") = obj_participantes("clave_carrera")
-        row("carrera") = obj_participantes("carrera")
-        row("promedio") = obj_participantes("promedio")
-        row("generacion") = obj_participantes("generacion")
-        row("entidad") = obj_participantes("entidad")
-        row("sexo") = obj_participantes("sexo")
-        row("status") = obj_participantes("status")
+    Private Function Inserta_Renglones_DataTablexCodigo(ByVal participante As DataRow, ByVal DT_gridview As DataTable) As DataTable
+        Dim row As DataRow = DT_gridview.NewRow
+        row("id_dependencia") = participante("id_dependencia")
+        row("clave_unica") = participante("clave_unica")
+        row("nombre") = participante("nombre")
+        row("apellido_paterno") = participante("apellido_paterno")
+        row("apellido_materno") = participante("apellido_materno")
+        row("clave_carrera") = participante("clave_carrera")
+        row("carrera") = participante("carrera")
+        row("promedio") = participante("promedio")
+        row("generacion") = participante("generacion")
+        row("entidad") = participante("entidad")
+        row("sexo") = participante("sexo")
+        row("status") = participante("status")
 
         DT_gridview.Rows.Add(row)
         Return DT_gridview
@@ -163,7 +161,7 @@ Public Class FPromedios
 
     Private Function Configura_Columna(ByVal dgv_promedio As DataGridView, ByVal col_nombre As String, ByVal encabezado As String, ByVal visible As Boolean, ByVal solo_lectura As Boolean,
                                        ByVal agregada As Boolean, ByVal align_header As DataGridViewContentAlignment, ByVal align_cell As DataGridViewContentAlignment,
-                                       ByVal col_col As Color, Optional ByVal ancho As Short = 0) As DataGridView
+                                       ByVal color_columna As Color, Optional ByVal ancho As Short = 0) As DataGridView
 
         dgv_promedio.Font = New Font("ARIAL", 9)
 
@@ -768,10 +766,9 @@ Public Class FPromedios
     End Function
 
     Private Sub Agregar_Datos_Combobox_Generacion(ByRef combo_box As System.Windows.Forms.ComboBox)
-        Dim coman As BindingSource = Nothing
-        coman = CType(combo_box.DataSource, BindingSource)
+        Dim origen_datos As BindingSource = CType(combo_box.DataSource, BindingSource)
 
-        Dim datos As DataSet = CType(coman.DataSource, DataSet)
+        Dim datos As DataSet = CType(origen_datos.DataSource, DataSet)
 
         Dim row As DataRow
         ' Assumes dataset table 1 is the table behind the combo's binding source and that its
@@ -781,7 +778,7 @@ Public Class FPromedios
         row(0) = "XXXX"
         datos.Tables(1).Rows.InsertAt(row, 0)
 
-        combo_box.DataSource = coman
+        combo_box.DataSource = origen_datos
 
         combo_box.Refresh()
         combo_box.DisplayMember = "generacion"
